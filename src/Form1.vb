@@ -25,7 +25,7 @@ Public Class Form1
         If fc.fファイル関係.Isファイルが存在(fc.コマンドライン(0)) = True Then
             Dim cmd_line As String = ""
             ' The relaunch command line is the original arguments rejoined with single spaces.
-            If 1 < fc.コマンドライン.Length Then
+            If 0 < fc.コマンドライン.Length Then
                 For ii As Integer = 0 To fc.コマンドライン.Length - 1
                     If "" <> cmd_line Then
                         cmd_line += " "
