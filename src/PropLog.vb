@@ -31,7 +31,7 @@ Module PropLog
     ''' ログを書き込み
     ''' </summary>
     Public Sub PutLog(ByVal level As String, ByVal action As String, ByVal msg As String, Optional ByVal funcName As String = "")
-        ' The level is one of the one-letter LOG_ constants. Quotes in level, action and PC name
+        ' The level is one of the one-letter LOG_ constants. Quotes in level, action, caller and PC name
         ' are doubled for the SQL literal. Quotes in msg become "&Q_", and msg is then cut to 5990
         ' by midByte's count.
         Dim sql As New System.Text.StringBuilder()
@@ -47,7 +47,7 @@ Module PropLog
         'msgの' → &Q_
         sql.Append(",'" & midByte(Replace(msg, "'", "&Q_"), 5990) & "'")
         '呼び出し元
-        sql.Append(",'" & Replace(PropRes.LoginUser, "'", "''") & "@" & Replace(PropRes.LoginUser, "'", "''") & "'")
+        sql.Append(",'" & Replace(funcName, "'", "''") & "@" & Replace(PropRes.LoginUser, "'", "''") & "'")
         sql.Append(",'" & Replace(fc.AdoObj.ClientPCName, "'", "''") & "'")
         sql.Append(")")
         fc.AdoObj.ExecCmd(sql, False)
