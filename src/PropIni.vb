@@ -22,6 +22,8 @@ Module PropIni
     ''' <remarks>この変数を参照することは無い。</remarks>
     Private mIniTimeOut As Integer = 0
     Private mIsSetIniTimeOut As Boolean = False
+    ''' <summary>EXEフォルダのcolor.ini(最初に読む時に開く)</summary>
+    Private mIniColor As cIniFile
 #End Region
 
 #Region "変数定義(テキストファイル印刷)"
@@ -83,12 +85,15 @@ Module PropIni
     Public Function GetString(ByVal section As String, ByVal keyword As String, Optional ByVal iniPath As String = IniFileName) As String
         Dim Path As String = fc.s文字関係.AddTail(fc.aシステム関係.実行時のEXEパス(), "\") & iniPath
         Dim rStr As String = ""
-        ' Only firstCare.ini (exact case) and Upload.ini (any case) are read. Any other name
-        ' returns an empty string.
+        ' Only firstCare.ini (exact case), Upload.ini and color.ini (any case) are read. Any other
+        ' name returns an empty string.
         If iniPath = IniFileName Then
             rStr = fc.IniFc.GetString(section, keyword)
         ElseIf LCase(iniPath) = LCase("Upload.ini") Then
             rStr = fc.IniUpload.GetString(section, keyword)
+        ElseIf LCase(iniPath) = LCase(ColorIniName) Then
+            If mIniColor Is Nothing Then mIniColor = New cIniFile(Path)
+            rStr = mIniColor.GetString(section, keyword)
         End If
         Return rStr
     End Function

@@ -153,20 +153,20 @@ Public Class cIPConfig
         'Get Adapter name info (used on IP Renew/Release)
         Declare Auto Function GetInterfaceInfo Lib "Iphlpapi.dll" (ByVal PIfTableBuffer As Byte(), ByRef size As Integer) As Integer
         ' Copy memory pointed to a data structure block
-        Declare Auto Sub CopyMemoryFixedInfo Lib "Kernel32.dll" Alias "CopyMemory" (<Out()> ByVal dest As FixedInfo, ByVal source As Byte(), ByVal size As Integer)
+        Declare Auto Sub CopyMemoryFixedInfo Lib "Kernel32.dll" Alias "RtlMoveMemory" (<Out()> ByVal dest As FixedInfo, ByVal source As Byte(), ByVal size As Integer)
         ''' <summary>
         ''' The size argument must be Marshal.SizeOf of the destination, so exactly one native
         ''' record is read from the pointer.
         ''' </summary>
-        Declare Auto Sub CopyMemoryIPAddrString Lib "Kernel32.dll" Alias "CopyMemory" (ByRef dest As IPAddrString, ByVal source As IntPtr, ByVal size As Integer)
-        Declare Auto Sub CopyMemoryIPAdapterInfo Lib "Kernel32.dll" Alias "CopyMemory" (ByRef dest As IPAdapterInfo, ByVal source As Byte(), ByVal size As Integer)
-        Declare Auto Sub CopyMemoryIPAdapterInfoP Lib "Kernel32.dll" Alias "CopyMemory" (ByRef dest As IPAdapterInfo, ByVal source As IntPtr, ByVal size As Integer)
+        Declare Auto Sub CopyMemoryIPAddrString Lib "Kernel32.dll" Alias "RtlMoveMemory" (ByRef dest As IPAddrString, ByVal source As IntPtr, ByVal size As Integer)
+        Declare Auto Sub CopyMemoryIPAdapterInfo Lib "Kernel32.dll" Alias "RtlMoveMemory" (ByRef dest As IPAdapterInfo, ByVal source As Byte(), ByVal size As Integer)
+        Declare Auto Sub CopyMemoryIPAdapterInfoP Lib "Kernel32.dll" Alias "RtlMoveMemory" (ByRef dest As IPAdapterInfo, ByVal source As IntPtr, ByVal size As Integer)
         ''' <summary>
         ''' Passing an array element ByRef hands the API the address of that element, so the copy
         ''' starts at that byte offset.
         ''' </summary>
-        Declare Auto Sub CopyMemoryInt Lib "Kernel32.dll" Alias "CopyMemory" (ByRef dest As Integer, ByRef source As Byte, ByVal size As Integer)
-        Declare Auto Sub CopyMemoryIPAdapterIndexMap Lib "Kernel32.dll" Alias "CopyMemory" (ByRef dest As IPAdapterIndexMap, ByRef source As Byte, ByVal size As Integer)
+        Declare Auto Sub CopyMemoryInt Lib "Kernel32.dll" Alias "RtlMoveMemory" (ByRef dest As Integer, ByRef source As Byte, ByVal size As Integer)
+        Declare Auto Sub CopyMemoryIPAdapterIndexMap Lib "Kernel32.dll" Alias "RtlMoveMemory" (ByRef dest As IPAdapterIndexMap, ByRef source As Byte, ByVal size As Integer)
         ' Get MAC address, etc...
         Declare Auto Function IpReleaseAddress Lib "Iphlpapi.dll" (ByRef AdapterInfo As IPAdapterIndexMap) As Integer
         Declare Auto Function IpRenewAddress Lib "Iphlpapi.dll" (ByRef AdapterInfo As IPAdapterIndexMap) As Integer
@@ -615,6 +615,7 @@ Public Class cIPConfig
             ' 不要な時はデバッグ出力しない.
             If isDebugPrint = False Then Exit Sub
         End If
+        Console.WriteLine(s)
     End Sub
 #End Region
 

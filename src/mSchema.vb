@@ -69,6 +69,8 @@ Module mSchema
             MsgBox("データ定義体が見つかりません。処理を中断します。 - " & tgtfilePath, MsgBoxStyle.Critical)
             Return False
         End Try
+        ' 前回の読込みのテーブルは捨てる
+        ReDim SchemaAllTables(0)
 
         For j As Integer = 0 To FileDat.Length - 1
             Dim strLine As String = FileDat.GetValue(j).ToString
