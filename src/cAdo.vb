@@ -11,7 +11,7 @@ Public Class cAdo
     Private mRows As New List(Of Object())
     Private mCols As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
     Private mPos As Integer
-    ''' <summary>GetRs_Updateのテーブル、条件と、SetIntで設定したフィールド</summary>
+    ''' <summary>GetRs_Updateのテーブル、Where句と、SetIntで設定したフィールド</summary>
     Private mUpdTable As String
     Private mUpdWhere As String
     Private mUpdFields As New Dictionary(Of String, Object)
@@ -20,10 +20,11 @@ Public Class cAdo
         If mConn Is Nothing Then
             Dim provider As String = PropIni.GetString("MSEE", "provider")
             If provider = "" Then provider = "System.Data.SqlClient"
+            Dim db As String = PropIni.MSEE_DbName
             Dim csb As New DbConnectionStringBuilder
             csb("Data Source") = PropIni.MSEE_ServerName
-            If PropIni.MSEE_DbName <> "" Then
-                csb("Initial Catalog") = PropIni.MSEE_DbName
+            If db <> "" Then
+                csb("Initial Catalog") = db
                 csb("Integrated Security") = True
             End If
             mConn = DbProviderFactories.GetFactory(provider).CreateConnection()
@@ -67,9 +68,9 @@ Public Class cAdo
 
     ''' <summary>更新用に、テーブルの全フィールドを読込む(条件 "" は全行)</summary>
     Public Sub GetRs_Update(ByVal tableName As String, ByVal where As String)
-        GetRs("Select * From [" & tableName & "]" & If(where = "", "", " Where " & where))
+        mUpdWhere = If(where = "", "", " Where " & where)
+        GetRs("Select * From [" & tableName & "]" & mUpdWhere)
         mUpdTable = tableName
-        mUpdWhere = where
     End Sub
 
     Public ReadOnly Property EOF() As Boolean
@@ -116,7 +117,7 @@ Public Class cAdo
                 cmd.Parameters.Add(prm)
                 sets.Add("[" & fld.Key & "] = " & prm.ParameterName)
             Next
-            cmd.CommandText = "Update [" & mUpdTable & "] Set " & Join(sets.ToArray(), ", ") & If(mUpdWhere = "", "", " Where " & mUpdWhere)
+            cmd.CommandText = "Update [" & mUpdTable & "] Set " & Join(sets.ToArray(), ", ") & mUpdWhere
             cmd.ExecuteNonQuery()
         End Using
         mUpdFields.Clear()
