@@ -37,11 +37,11 @@ Public Class cIniFile
         sList.itemList = New List(Of itemData)
 
         Dim inBuf As String()
+        ' FullPath is set before the read, so a write creates a file that could not be read. On
+        ' failure SectionList stays empty, so lookups return "" or 0.
+        FullPath = pInFileName
         Try
             inBuf = IO.File.ReadAllLines(pInFileName, System.Text.Encoding.Default)
-            ' FullPath is set only after a successful read. On failure SectionList stays empty, so
-            ' lookups return "" or 0.
-            FullPath = pInFileName
         Catch ex As Exception
             MsgBox("Ini File Open Error - " & ex.Message, MsgBoxStyle.Critical)
             Return
@@ -75,12 +75,12 @@ Public Class cIniFile
                 If sList.sectionName <> "" AndAlso cmmPos > 1 Then
                     Dim k As Integer
                     For k = 1 To cmmPos
-                        If Mid(aStr, k, 1) <> "" Then Exit For
+                        If Mid(aStr, k, 1) <> " " And Mid(aStr, k, 1) <> vbTab Then Exit For
                     Next
                     If k = cmmPos Then Continue For
 
                     Dim itm As New itemData
-                    itm.keyword = Mid(aStr, k, cmmPos - k)
+                    itm.keyword = Mid(aStr, k, cmmPos - k).TrimEnd(" "c, ControlChars.Tab)
                     itm.opComment = Mid(aStr, cmmPos + 1)
                     itm.operand = ""
 

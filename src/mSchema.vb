@@ -101,28 +101,32 @@ Module mSchema
                 End If
 
                 '=== フィールド情報のセット
-                If InStr(LCase(strLine), "uniqueidentifier") > 0 Or _
-                   InStr(LCase(strLine), "varchar") > 0 Or _
-                   InStr(LCase(strLine), "int") > 0 Or _
-                   InStr(LCase(strLine), "datetime") > 0 Then
+                ' 列の行は [列名] で始まる。型は列名の後ろから読む(名前やCONSTRAINTの int 等を型としない)
+                Dim strType As String = ""
+                If strLine.TrimStart().StartsWith("[") Then strType = LCase(Mid(strLine, InStr(strLine, "]") + 1))
+                If InStr(strType, "uniqueidentifier") > 0 Or _
+                   InStr(strType, "varchar") > 0 Or _
+                   InStr(strType, "int") > 0 Or _
+                   InStr(strType, "datetime") > 0 Then
                     '*** テーブルのフィールド情報
                     cRec += 1
                     ReDim Preserve SchemaAllTables(iTable).cols(cRec)
-                    ' Without brackets the slot is still added, but its name and type stay empty.
+                    ' Without the closing bracket the slot is still added, but its name and type
+                    ' stay empty.
                     If InStr(strLine, "[") > 0 And InStr(strLine, "]") > 0 Then
                         SchemaAllTables(iTable).cols(cRec).colName = Mid(strLine, InStr(strLine, "[") + 1, InStr(strLine, "]") - InStr(strLine, "[") - 1)
-                        If InStr(LCase(strLine), "varchar") > 0 Then
+                        If InStr(strType, "varchar") > 0 Then
                             SchemaAllTables(iTable).cols(cRec).colType = "varchar"
-                            If InStr(strLine, "(") > 0 And InStr(strLine, ")") > 0 Then
-                                ' The text after the first "(", such as "50) COLLATE ...", goes to
-                                ' fc.ToInt. colLen stays 0 for every type other than varchar.
-                                SchemaAllTables(iTable).cols(cRec).colLen = fc.ToInt(Mid(strLine, InStr(strLine, "(") + 1))
+                            If InStr(strType, "(") > 0 And InStr(strType, ")") > 0 Then
+                                ' The text after the type's first "(", such as "50) COLLATE ...",
+                                ' goes to fc.ToInt. colLen stays 0 for every type other than varchar.
+                                SchemaAllTables(iTable).cols(cRec).colLen = fc.ToInt(Mid(strType, InStr(strType, "(") + 1))
                             End If
-                        ElseIf InStr(LCase(strLine), "int") > 0 Then
+                        ElseIf InStr(strType, "int") > 0 Then
                             SchemaAllTables(iTable).cols(cRec).colType = "int"
-                        ElseIf InStr(LCase(strLine), "datetime") > 0 Then
+                        ElseIf InStr(strType, "datetime") > 0 Then
                             SchemaAllTables(iTable).cols(cRec).colType = "datetime"
-                        ElseIf InStr(LCase(strLine), "uniqueidentifier") > 0 Then
+                        ElseIf InStr(strType, "uniqueidentifier") > 0 Then
                             SchemaAllTables(iTable).cols(cRec).colType = "uniqueidentifier"
                         End If
                     End If

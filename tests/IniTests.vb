@@ -74,25 +74,33 @@ Public Class IniTests
     <Fact>
     Public Sub cIniFile_書換はコメントと他の行を残す_キーとセクションの追加_大文字小文字を区別しない()
         Dim f As String = Path.GetTempFileName()
-        File.WriteAllLines(f, {"; 先頭", "[Main]", "Path=C:\x   ; 場所", "Count=3", "", "[Other]", "Name=abc"})
+        File.WriteAllLines(f, {"; 先頭", "[Main]", "Path=C:\x   ; 場所", "Count=3", "  Size = 10", "", "[Other]", "Name=abc"})
         Dim ini As New cIniFile(f)
         Assert.Equal("C:\x", ini.GetString("MAIN", "path"))
         Assert.Equal(3, ini.GetInt("main", "COUNT"))
+        Assert.Equal(10, ini.GetInt("main", "size"))
         ini.PutString("main", "PATH", "D:\y")
+        ini.PutString("main", "Size", "20")
         ini.PutString("Other", "New", "1")
         ini.PutString("追加", "キー", "値")
-        Assert.Equal({"; 先頭", "[Main]", "Path=D:\y   ; 場所", "Count=3", "", "[Other]", "Name=abc", "New=1", "[追加]", "キー=値"}, File.ReadAllLines(f))
+        Assert.Equal({"; 先頭", "[Main]", "Path=D:\y   ; 場所", "Count=3", "Size=20", "", "[Other]", "Name=abc", "New=1", "[追加]", "キー=値"}, File.ReadAllLines(f))
         Assert.Equal("値", ini.GetString("追加", "キー"))
         File.Delete(f)
     End Sub
 
     <Fact>
-    Public Sub cIniFile_ファイルがなければメッセージ_空と0()
+    Public Sub cIniFile_ファイルがなければメッセージ_空と0_書けばファイルを作る()
+        Dim f As String = Path.Combine(dir, "なし.ini")
         Dim ini As cIniFile = Nothing
         Dim 画面 As New 画面操作
-        画面.答えながら({"OK"}, Sub() ini = New cIniFile(Path.Combine(dir, "なし.ini")))
+        画面.答えながら({"OK"}, Sub() ini = New cIniFile(f))
         Assert.StartsWith("Ini File Open Error - ", 画面.メッセージ.Single())
         Assert.Equal("", ini.GetString("a", "b"))
         Assert.Equal(0, ini.GetInt("a", "b"))
+        ' 書けない時のメッセージには答えず、失敗とする
+        Call New 画面操作().答えながら({}, Sub() ini.PutString("a", "b", "c"))
+        Assert.Equal({"[a]", "b=c"}, File.ReadAllLines(f))
+        Assert.Equal("c", ini.GetString("a", "b"))
+        File.Delete(f)
     End Sub
 End Class

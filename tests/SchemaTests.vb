@@ -50,6 +50,25 @@ Public Class SchemaTests
         Assert.Equal("12", mSchema.DbVersion)
     End Sub
 
+    <Fact>
+    Public Sub 型は列名の後から読む_列でない行は列にしない()
+        Directory.CreateDirectory(backup)
+        File.WriteAllLines(Path.Combine(backup, "CreateTable.SQL.V2"),
+                           {"CREATE TABLE [dbo].[PrintLog] (",
+                            vbTab & "[PrintDate] [datetime] NULL ,",
+                            vbTab & "[備考(全角)] [varchar] (20) COLLATE Japanese_CI_AS NULL ,",
+                            vbTab & "[PointID] [uniqueidentifier] NOT NULL",
+                            ") ON [PRIMARY]", "GO",
+                            "ALTER TABLE [dbo].[PrintLog] WITH NOCHECK ADD",
+                            vbTab & "CONSTRAINT [PK_PrintLog] PRIMARY KEY CLUSTERED", vbTab & "(", vbTab & vbTab & "[PointID]", vbTab & ") ON [PRIMARY]", "GO"})
+        Assert.True(mSchema.MakeSchemaList(True))
+        Assert.Equal("CREATE TABLE [dbo].[PrintLog] (" & vbCr &
+                     " [PrintDate] [datetime] NULL," & vbCr &
+                     " [備考(全角)] [varchar] (20) COLLATE Japanese_CI_AS NULL," & vbCr &
+                     " [PointID] [uniqueidentifier] DEFAULT(NEWID()) NOT NULL" & vbCr &
+                     ") ON [PRIMARY]", mSchema.Schema_MakeCreateTableSQL("PrintLog"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Directory.Exists(backup) Then Directory.Delete(backup, True)
     End Sub
