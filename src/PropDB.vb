@@ -40,7 +40,7 @@ Module PropDB
 	Public Function 利用者Key_最大Seq番号_設定(ByVal adoObj As cAdo, ByVal value As Integer) As Boolean
 		adoObj.GetRs_Update("管理情報", "")
 		If adoObj.EOF = False Then
-			adoObj.SetInt("登録番号", CType(value, Integer))
+			adoObj.SetInt("登録番号", value)
 			adoObj.Update()
 		End If
 		Return True

@@ -46,8 +46,6 @@ Module PropIni
         ' Writes only through fc.IniFc, so a value reaches disk only when iniPath is exactly
         ' IniFileName; the comparison is case-sensitive. The protected names are checked first and
         ' without regard to case.
-        Dim Path As String = fc.s文字関係.AddTail(fc.aシステム関係.実行時のEXEパス(), "\") & iniPath
-
         '保護している色情報を読み込むiniファイルが、アクセスされないか、念の為。
         If LCase(iniPath) = LCase(ColorIniName) Or _
             LCase(iniPath) = LCase(PropertyIniName) Or _
@@ -108,9 +106,6 @@ Module PropIni
     ''' <param name="keyword">キーワード</param>
     ''' <param name="iniPath">iniファイルのパス</param>
     Public Function GetInt(ByVal section As String, ByVal keyword As String, Optional ByVal iniPath As String = IniFileName) As Integer
-        Dim Path As String = fc.s文字関係.AddTail(fc.aシステム関係.実行時のEXEパス(), "\") & iniPath
-        Dim rStr As String = "" '空のString
-
         ' Any file other than firstCare.ini yields 0.
         If iniPath = IniFileName Then
             Return fc.IniFc.GetInt(section, keyword)
@@ -128,9 +123,6 @@ Module PropIni
     ''' <param name="keyword">キーワード</param>
     ''' <param name="iniPath">iniファイルのパス</param>
     Public Function GetLong(ByVal section As String, ByVal keyword As String, Optional ByVal iniPath As String = IniFileName) As Long
-        Dim Path As String = fc.s文字関係.AddTail(fc.aシステム関係.実行時のEXEパス(), "\") & iniPath
-        Dim rStr As String = "" '空のString
-
         If iniPath = IniFileName Then
             Return fc.IniFc.GetInt(section, keyword)
         End If
@@ -391,8 +383,7 @@ Module PropIni
             Return tmp
         End Get
         Set(ByVal Value As Double)
-            Dim String_Value As String = CStr(Value)
-            PropIni.SetString("居宅介護支援", "週当たりの常勤換算時間数", String_Value, IniFileName)
+            PropIni.SetString("居宅介護支援", "週当たりの常勤換算時間数", CStr(Value), IniFileName)
         End Set
     End Property
     Public Property 係数_全要支援() As Integer
@@ -408,8 +399,7 @@ Module PropIni
             Return tmp
         End Get
         Set(ByVal Value As Integer)
-            Dim String_Value As String = CStr(Value)
-            PropIni.SetString("居宅介護支援", "全要支援の係数", String_Value, IniFileName)
+            PropIni.SetString("居宅介護支援", "全要支援の係数", CStr(Value), IniFileName)
         End Set
     End Property
     Public Property 係数_暫定_要介護() As Integer
@@ -425,8 +415,7 @@ Module PropIni
             Return tmp
         End Get
         Set(ByVal Value As Integer)
-            Dim String_Value As String = CStr(Value)
-            PropIni.SetString("居宅介護支援", "暫定要介護の係数", String_Value, IniFileName)
+            PropIni.SetString("居宅介護支援", "暫定要介護の係数", CStr(Value), IniFileName)
         End Set
     End Property
     Public Property 係数_暫定_要支援() As Integer
@@ -442,8 +431,7 @@ Module PropIni
             Return tmp
         End Get
         Set(ByVal Value As Integer)
-            Dim String_Value As String = CStr(Value)
-            PropIni.SetString("居宅介護支援", "暫定要支援の係数", String_Value, IniFileName)
+            PropIni.SetString("居宅介護支援", "暫定要支援の係数", CStr(Value), IniFileName)
         End Set
     End Property
 #End Region
@@ -506,28 +494,28 @@ Module PropIni
         ' The section name is built from the mapped code, for example service 65 reads section
         ' "サービス種類_15_通所介護".
         Dim s As String = PropIni.GetString("サービス種類_" & getServiceSyuruiName(serviceSyurui), "表面色", ColorIniName)
-        Return ToRGB(s, CInt(透明度))
+        Return ToRGB(s, 透明度)
     End Function
     ''' <summary>
     ''' サービス色_ブライトシャドウ色
     ''' </summary>
     Public Function SS_BrightShadowColor(ByVal serviceSyurui As Integer, Optional ByVal 透明度 As en.定義_透明度 = en.定義_透明度.不透明) As System.Drawing.Color
         Dim s As String = PropIni.GetString("サービス種類_" & getServiceSyuruiName(serviceSyurui), "明影色", ColorIniName)
-        Return ToRGB(s, CInt(透明度))
+        Return ToRGB(s, 透明度)
     End Function
     ''' <summary>
     ''' サービス色_ダークシャドウ色
     ''' </summary>
     Public Function SS_DarkShadowColor(ByVal serviceSyurui As Integer, Optional ByVal 透明度 As en.定義_透明度 = en.定義_透明度.不透明) As System.Drawing.Color
         Dim s As String = PropIni.GetString("サービス種類_" & getServiceSyuruiName(serviceSyurui), "暗影色", ColorIniName)
-        Return ToRGB(s, CInt(透明度))
+        Return ToRGB(s, 透明度)
     End Function
     ''' <summary>
     ''' サービス色_文字色1
     ''' </summary>
     Public Function SS_Text1Color(ByVal serviceSyurui As Integer, Optional ByVal 透明度 As en.定義_透明度 = en.定義_透明度.不透明) As System.Drawing.Color
         Dim s As String = PropIni.GetString("サービス種類_" & getServiceSyuruiName(serviceSyurui), "文字色1", ColorIniName)
-        Return ToRGB(s, CInt(透明度))
+        Return ToRGB(s, 透明度)
     End Function
     ''' <summary>
     ''' サービス色_文字色2

@@ -68,7 +68,7 @@ Module PropLog
             If Asc(tmp) > 255 Or Asc(tmp) < 0 Then j += 1
             j += 1
             If outLen < j Then Exit For
-            res = res & Mid(inVal, i, 1)
+            res = res & tmp
         Next i
         Return res
     End Function

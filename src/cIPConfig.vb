@@ -208,7 +208,6 @@ Public Class cIPConfig
         Dim sbufData As Byte()
         Dim getFixed As FixedInfo
         Dim iNdx As Integer
-        Dim getFixdPtr As IntPtr
         Dim getIpAddrPtr As IntPtr
         Dim getIpAddress As IPAddrString
         Dim isLanOK As Boolean
@@ -222,7 +221,6 @@ Public Class cIPConfig
         Dim AdapterPtr As IntPtr
         Dim AddrPtr As IntPtr
         Dim AddrInfo As IPAddrString
-        Dim StringBuilderMAC As String
         Dim MACAddress As String
         Dim OneLease As Date
         Dim OneDate As Date
@@ -301,7 +299,6 @@ Public Class cIPConfig
 
         ' More..., Loop for the list of DNS Servers.. 
         getIpAddress = New IPAddrString()
-        getIpAddrPtr = New IntPtr
         ' First, print the one that's included in the FIXED_INFO structure: 
         DebugPrint(vbTab & vbTab & "DnsServerList...............: " & getFixed.DnsServerList.IPAddressString)
         ' Retrieve the additional structures from the linked list, starting with getFixed.DnsServerList.NextPointer:
@@ -384,7 +381,6 @@ Public Class cIPConfig
         LibWrap.CopyMemoryIPAdapterInfo(AdapterInfo, bufData, Marshal.SizeOf(AdapterInfo))
 
         ' Start enumerating adapters. See if we have more than one: 
-        AdapterPtr = New IntPtr
         MAC_Address = ""
         ' Loop all adapters until the NextPointer.. 
         Do
@@ -421,7 +417,6 @@ Public Class cIPConfig
             ' Loop through the array holding the address in bytes (using AddressLength property), 
             ' to retrieve each address. 
             MACAddress = ""
-            MACAddress = ""
             ' Each byte becomes two upper-case hex digits, with "-" between bytes. For example, 6
             ' bytes 00 1A 2B 3C 4D 5E give 00-1A-2B-3C-4D-5E (17 characters). AddressLength 0
             ' gives "".
@@ -455,7 +450,6 @@ Public Class cIPConfig
             ' Loop for additional IP Addresses: 
             ' Check NextPointer... if valid, loop again...
             ' Declare variables and allocate. 
-            AddrPtr = New IntPtr
             AddrPtr = AdapterInfo.IPAddressList.NextPointer
             ' Loop for next Address if NextPointer it's valid... 
             AddrInfo = New IPAddrString()
@@ -474,7 +468,6 @@ Public Class cIPConfig
 
             ' Loop for additional Gateways: 
             ' Again, declare variables and assign: 
-            AddrPtr = New IntPtr
             AddrPtr = AdapterInfo.GatewayList.NextPointer
             ' Loop through next pointer while there are more: 
             AddrInfo = New IPAddrString()

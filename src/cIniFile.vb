@@ -84,14 +84,7 @@ Public Class cIniFile
                     itm.opComment = Mid(aStr, cmmPos + 1)
                     itm.operand = ""
 
-                    Dim m As Integer = 0
                     For k = 1 To itm.opComment.Length
-
-                        If Mid(itm.opComment, k, 1) = " " Or Mid(itm.opComment, k, 1) = vbTab Then
-                            If m = 0 Then m = k
-                        Else
-                            m = 0
-                        End If
                         If Mid(itm.opComment, k, 1) = ";" Then Exit For
 
                         itm.operand = itm.operand & Mid(itm.opComment, k, 1)
@@ -101,7 +94,7 @@ Public Class cIniFile
                     ' Cut opComment back to the whitespace run before the ';' or the line end.
                     ' "Path=C:\x   ; note" keeps operand "C:\x" and opComment "   ; note". A value
                     ' made only of spaces leaves opComment as the whole text after '='.
-                    For m = k - 1 To 1 Step -1
+                    For m As Integer = k - 1 To 1 Step -1
                         If Mid(itm.opComment, m, 1) <> " " And Mid(itm.opComment, m, 1) <> vbTab Then
                             itm.opComment = Mid(itm.opComment, m + 1)
                             Exit For

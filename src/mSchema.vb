@@ -73,7 +73,7 @@ Module mSchema
         ReDim SchemaAllTables(0)
 
         For j As Integer = 0 To FileDat.Length - 1
-            Dim strLine As String = FileDat.GetValue(j).ToString
+            Dim strLine As String = FileDat(j)
             If Mid(strLine, 1, 6) = "$ Ver " Then
                 Dim tmpDat() As String = Split(strLine, ".")
                 ' Pads the split to four pieces so tmpDat(1) exists even when the line has no dot.
