@@ -520,9 +520,9 @@ Module PropIni
     ''' <summary>
     ''' サービス色_文字色2
     ''' </summary>
-    Public Function SS_Text2Color(ByVal serviceSyurui As Integer, Optional ByVal 透明度 As Integer = 255) As System.Drawing.Color
+    Public Function SS_Text2Color(ByVal serviceSyurui As Integer, Optional ByVal 透明度 As Integer = en.定義_透明度.不透明) As System.Drawing.Color
         ' Unlike the other colour getters, this one takes the alpha as a plain Integer with a
-        ' default of 255.
+        ' default of 不透明 (255).
         Dim s As String = PropIni.GetString("サービス種類_" & getServiceSyuruiName(serviceSyurui), "文字色2", ColorIniName)
         Return ToRGB(s, 透明度)
     End Function
@@ -532,26 +532,26 @@ Module PropIni
 #Region "ケアカレンダー(V4)介護予防"
     Public Function Get介護予防_文字色() As System.Drawing.Color
         Dim s As String = PropIni.GetString("V3介護予防", "表示文字色", ColorIniName)
-        ' Always fully opaque, since alpha is fixed at 255.
-        Return ToRGB(s, 255)
+        ' Always fully opaque, since alpha is fixed at 不透明.
+        Return ToRGB(s, en.定義_透明度.不透明)
     End Function
 #End Region
 
 #Region "ケアカレンダー(V4)他事業所"
     Public Function Get他事業所_背景色() As System.Drawing.Color
         Dim s As String = PropIni.GetString("V3他支援事業所", "背景色", ColorIniName)
-        Return ToRGB(s, 255)
+        Return ToRGB(s, en.定義_透明度.不透明)
     End Function
 #End Region
 
 #Region "ケアカレンダー(V4)請求ロック中"
     Public Function Get請求_選択不可色() As System.Drawing.Color
         Dim s As String = PropIni.GetString("V3請求画面", "選択不可色", ColorIniName)
-        Return ToRGB(s, 255)
+        Return ToRGB(s, en.定義_透明度.不透明)
     End Function
     Public Function Get請求_選択色() As System.Drawing.Color
         Dim s As String = PropIni.GetString("V3請求画面", "選択色", ColorIniName)
-        Return ToRGB(s, 255)
+        Return ToRGB(s, en.定義_透明度.不透明)
     End Function
 #End Region
 

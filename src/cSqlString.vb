@@ -137,7 +137,7 @@ Public Class cSqlString
             ' フィールド名にカッコ付加されていない時ONになるboolean.
             Dim is付加対象 As Boolean
             If isフィールド名にカッコなし Then
-                is付加対象 = 0
+                is付加対象 = False
             Else
                 ' [0]と文字の位置.
                 is付加対象 = (Mid(DBフィールド名, 1, 1) <> "[")
