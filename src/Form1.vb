@@ -59,21 +59,21 @@ Public Class Form1
         Timer1.Enabled = False
         Dim FileNames As String() = Nothing
         ' Files one folder level down are stored as "folder\name". Deeper levels are not scanned.
-        For Each folderName2 As String In fc.fファイル関係.フォルダ名の全取得(fc.aシステム関係.実行時のEXEパス() & "\" & 作業フォルダ名, "*.*")
-            If "" = folderName2 Then Continue For
-            FileNames = fc.fファイル関係.ファイル名の全取得(folderName2, "*.*")
-            For Each fileName2 As String In FileNames
-                If "" = fileName2 Then Continue For
-                全ファイルリスト.Add(Mid(folderName2, InStrRev(folderName2, "\") + 1) & "\" & System.IO.Path.GetFileName(fileName2))
+        For Each folderPath As String In fc.fファイル関係.フォルダ名の全取得(fc.aシステム関係.実行時のEXEパス() & "\" & 作業フォルダ名, "*.*")
+            If "" = folderPath Then Continue For
+            FileNames = fc.fファイル関係.ファイル名の全取得(folderPath, "*.*")
+            For Each filePath As String In FileNames
+                If "" = filePath Then Continue For
+                全ファイルリスト.Add(Mid(folderPath, InStrRev(folderPath, "\") + 1) & "\" & System.IO.Path.GetFileName(filePath))
             Next
         Next
         FileNames = fc.fファイル関係.ファイル名の全取得(fc.aシステム関係.実行時のEXEパス() & "\" & 作業フォルダ名, "*.*")
-        For Each fileName2 As String In FileNames
-            If "" = fileName2 Then Continue For
+        For Each filePath As String In FileNames
+            If "" = filePath Then Continue For
             ' The updater's own executable is skipped, matched by name without extension and
             ' ignoring case.
-            If LCase(fc.aシステム関係.実行時のEXE名()) = LCase(Path.GetFileNameWithoutExtension(fileName2)) Then Continue For
-            全ファイルリスト.Add(Path.GetFileName(fileName2))
+            If LCase(fc.aシステム関係.実行時のEXE名()) = LCase(Path.GetFileNameWithoutExtension(filePath)) Then Continue For
+            全ファイルリスト.Add(Path.GetFileName(filePath))
         Next
 
         With ListView1
@@ -83,15 +83,15 @@ Public Class Form1
             Dim fullPath As String
             ' The order of 全ファイルリスト, ListView1.Items and ViewItemList must match, because
             ' btn更新_Click reads all three by the same index.
-            For Each fileName1 As String In 全ファイルリスト
+            For Each fileName As String In 全ファイルリスト
                 With .Items
                     itm = New ViewItem
-                    itm.fileName = fileName1
-                    itm.newDate = fc.fファイル関係.ファイルの更新日を取得(fc.aシステム関係.実行時のEXEパス() & "\" & 作業フォルダ名 & "\" & fileName1)
+                    itm.fileName = fileName
+                    itm.newDate = fc.fファイル関係.ファイルの更新日を取得(fc.aシステム関係.実行時のEXEパス() & "\" & 作業フォルダ名 & "\" & fileName)
                     ' A missing installed file keeps the default Date, which is earlier than any
                     ' real date, so it is always marked for update.
                     itm.oldDate = Nothing
-                    fullPath = fc.aシステム関係.実行時のEXEパス() & "\" & fileName1
+                    fullPath = fc.aシステム関係.実行時のEXEパス() & "\" & fileName
                     If fc.fファイル関係.Isファイルが存在(fullPath) = True Then itm.oldDate = fc.fファイル関係.ファイルの更新日を取得(fullPath)
                     ' The downloaded copy must be strictly newer. Equal dates are not copied.
                     If itm.oldDate < itm.newDate Then
@@ -139,9 +139,9 @@ Public Class Form1
         For ii As Integer = 0 To ListView1.Items.Count - 1
             ' Create the target subfolder first so the copy into it can succeed.
             If InStr(全ファイルリスト(ii), "\") > 0 Then
-                Dim folderName1 As String = fc.aシステム関係.実行時のEXEパス() & "\" & Mid(全ファイルリスト(ii), 1, InStr(全ファイルリスト(ii), "\") - 1)
-                If fc.fファイル関係.Isフォルダが存在(folderName1) = False Then
-                    fc.fファイル関係.フォルダを作成(folderName1)
+                Dim folderPath As String = fc.aシステム関係.実行時のEXEパス() & "\" & Mid(全ファイルリスト(ii), 1, InStr(全ファイルリスト(ii), "\") - 1)
+                If fc.fファイル関係.Isフォルダが存在(folderPath) = False Then
+                    fc.fファイル関係.フォルダを作成(folderPath)
                 End If
             End If
             If ViewItemList(ii).isUpdate = True Then

@@ -46,19 +46,16 @@ Module PropDB
 		Return True
 	End Function
 
-	''' <summary>
-	''' This holds a column name, not a value.
-	''' </summary>
-	Private バージョンアップ確認メッセージ出力日付 As String = "前回バージョンアップ確認日時"
+	Private バージョンアップ確認メッセージ出力日付_fldName As String = "前回バージョンアップ確認日時"
     Public Property Isバージョンアップ確認メッセージ出力日付() As Date
         Get
             With fc.AdoObj_Seq
                 Dim strSQL As String = String.Format("Select [{0}] From [{1}]", _
-                                                     バージョンアップ確認メッセージ出力日付, _
+                                                     バージョンアップ確認メッセージ出力日付_fldName, _
                                                      "管理情報")
                 ' Reads through AdoObj_Seq, while the setter writes through AdoObj.
                 .GetRs(strSQL)
-                Return .GetDate(バージョンアップ確認メッセージ出力日付)
+                Return .GetDate(バージョンアップ確認メッセージ出力日付_fldName)
             End With
         End Get
         Set(ByVal Value As Date)
@@ -67,7 +64,7 @@ Module PropDB
                 ' accept that text as a datetime.
                 Dim strSQL As String = String.Format("update [{0}] Set [{1}] = '{2}'", _
                                                      "管理情報", _
-                                                     バージョンアップ確認メッセージ出力日付, _
+                                                     バージョンアップ確認メッセージ出力日付_fldName, _
                                                      Value)
                 .ExecCmd(strSQL, False)
             End With

@@ -211,7 +211,7 @@ Public Class cIPConfig
         Dim getIpAddrPtr As IntPtr
         Dim getIpAddress As IPAddrString
         Dim isLanOK As Boolean
-        Dim isWifiOK As Boolean
+        Dim isEthernet As Boolean
         Dim isRelease As Boolean
         Dim isRenew As Boolean
         Dim iAdapterIndex As Integer
@@ -222,8 +222,8 @@ Public Class cIPConfig
         Dim AddrPtr As IntPtr
         Dim AddrInfo As IPAddrString
         Dim MACAddress As String
-        Dim OneLease As Date
-        Dim OneDate As Date
+        Dim LeaseObtainedDate As Date
+        Dim LeaseExpiresDate As Date
         Dim NumEntries As Integer
         Dim vars As Integer
         Dim countvars As Integer
@@ -242,7 +242,7 @@ Public Class cIPConfig
         '
         '**********************************************************************
         isLanOK = False
-        isWifiOK = False
+        isEthernet = False
         isRelease = False
         isRenew = False
         isLeaseShow = False
@@ -386,8 +386,8 @@ Public Class cIPConfig
         Do
             ' Write the info to the console from the managed structure 
             ' Max length of the pointer*2...
-            isWifiOK = False
-            ' isWifiOK is reset for each adapter and set only for type 6, so the MAC and IP copies
+            isEthernet = False
+            ' isEthernet is reset for each adapter and set only for type 6, so the MAC and IP copies
             ' below take the last Ethernet adapter in the list. isLanOK is never reset inside the
             ' loop, so once it is True it stays True for every later adapter.
             Select Case AdapterInfo.Type
@@ -395,7 +395,7 @@ Public Class cIPConfig
                     ' Console.Write always runs, whatever isDebugPrint says.
                     Console.Write("Ethernet adapter ")
                     isLanOK = True
-                    isWifiOK = True
+                    isEthernet = True
                 Case IPAdapterTypes.MIB_IF_TYPE_TOKENRING
                     Console.Write("Token Ring adapter ")
                 Case IPAdapterTypes.MIB_IF_TYPE_FDDI
@@ -429,7 +429,7 @@ Public Class cIPConfig
                 End If
             Next
             DebugPrint(vbTab & vbTab & "Physical Address............: " & MACAddress)
-            If isWifiOK = True Then
+            If isEthernet = True Then
                 MAC_Address = MACAddress
             End If
 
@@ -439,7 +439,7 @@ Public Class cIPConfig
                 DebugPrint(vbTab & vbTab & "DHCPEnabled................ : No")
             End If
             DebugPrint(vbTab & vbTab & "IPAddress.................. : " & AdapterInfo.IPAddressList.IPAddressString)
-            If isWifiOK = True Then
+            If isEthernet = True Then
                 ' Only the first address of the adapter is kept. Additional addresses in the
                 ' linked list are printed but not stored.
                 IP_Address = AdapterInfo.IPAddressList.IPAddressString
@@ -491,12 +491,12 @@ Public Class cIPConfig
             If isLanOK = True Then
                 ' AddSeconds counts from the epoch, e.g. 86400 gives one day later. The result has
                 ' no time zone conversion.
-                OneLease = #1/1/1970#
-                OneDate = #1/1/1970#
-                OneLease = OneLease.AddSeconds(AdapterInfo.LeaseObtained)
-                OneDate = OneDate.AddSeconds(AdapterInfo.LeaseExpires)
-                DebugPrint(vbTab & vbTab & "LeaseObtained.............. : " & OneLease.ToString)
-                DebugPrint(vbTab & vbTab & "LeaseExpires............... : " & OneDate.ToString)
+                LeaseObtainedDate = #1/1/1970#
+                LeaseExpiresDate = #1/1/1970#
+                LeaseObtainedDate = LeaseObtainedDate.AddSeconds(AdapterInfo.LeaseObtained)
+                LeaseExpiresDate = LeaseExpiresDate.AddSeconds(AdapterInfo.LeaseExpires)
+                DebugPrint(vbTab & vbTab & "LeaseObtained.............. : " & LeaseObtainedDate.ToString)
+                DebugPrint(vbTab & vbTab & "LeaseExpires............... : " & LeaseExpiresDate.ToString)
             End If
 
             ' Get next pointer from information...  

@@ -67,21 +67,20 @@ Public Class cIniFile
             ' pass. A header is read only when '[' opens the line.
             For j As Integer = 1 To aStr.Length
                 ' Comment 제거
-                Dim cmmPos As Integer = 0
-                cmmPos = InStr(aStr, "=")
+                Dim eqPos As Integer = InStr(aStr, "=")
 
                 ' Keys are read only inside a named section, so text before the first header is
                 ' kept verbatim.
-                If sList.sectionName <> "" AndAlso cmmPos > 1 Then
+                If sList.sectionName <> "" AndAlso eqPos > 1 Then
                     Dim k As Integer
-                    For k = 1 To cmmPos
+                    For k = 1 To eqPos
                         If Mid(aStr, k, 1) <> " " And Mid(aStr, k, 1) <> vbTab Then Exit For
                     Next
-                    If k = cmmPos Then Continue For
+                    If k = eqPos Then Continue For
 
                     Dim itm As New itemData
-                    itm.keyword = Mid(aStr, k, cmmPos - k).TrimEnd(" "c, ControlChars.Tab)
-                    itm.opComment = Mid(aStr, cmmPos + 1)
+                    itm.keyword = Mid(aStr, k, eqPos - k).TrimEnd(" "c, ControlChars.Tab)
+                    itm.opComment = Mid(aStr, eqPos + 1)
                     itm.operand = ""
 
                     For k = 1 To itm.opComment.Length
@@ -154,9 +153,9 @@ Public Class cIniFile
     ''' "".
     ''' </summary>
     Public Function GetString(ByVal pSectionName As String, ByVal pKeyWord As String) As String
-        For Each iFile In SectionList
-            If pSectionName.ToUpper = iFile.sectionName.ToUpper Then
-                For Each itm In iFile.itemList
+        For Each secFile In SectionList
+            If pSectionName.ToUpper = secFile.sectionName.ToUpper Then
+                For Each itm In secFile.itemList
                     If pKeyWord.ToUpper = itm.keyword.ToUpper Then
                         Return itm.operand
                     End If
@@ -166,9 +165,9 @@ Public Class cIniFile
         Return ""
     End Function
     Public Function GetInt(ByVal pSectionName As String, ByVal pKeyWord As String) As Integer
-        For Each iFile In SectionList
-            If pSectionName.ToUpper = iFile.sectionName.ToUpper Then
-                For Each itm In iFile.itemList
+        For Each secFile In SectionList
+            If pSectionName.ToUpper = secFile.sectionName.ToUpper Then
+                For Each itm In secFile.itemList
                     If pKeyWord.ToUpper = itm.keyword.ToUpper Then
                         Return ToInt(itm.operand)
                     End If
@@ -216,7 +215,7 @@ Public Class cIniFile
 
         Dim lnStr(100) As System.Text.StringBuilder
         For Each secFile In SectionList
-            Dim lastSection As Boolean = False
+            Dim isTargetSection As Boolean = False
             Dim updateSection As Boolean = False
             If secFile.sectionName = vbCr Then
                 ln += 1
@@ -229,7 +228,7 @@ Public Class cIniFile
 
                 ' Every section whose name matches is edited, so duplicated sections each get the
                 ' key.
-                If pSectionName.ToUpper = secFile.sectionName.ToUpper Then lastSection = True
+                If pSectionName.ToUpper = secFile.sectionName.ToUpper Then isTargetSection = True
             End If
 
             If secFile.itemList.Count > 0 Then
@@ -238,7 +237,7 @@ Public Class cIniFile
                     If UBound(lnStr) = ln Then ReDim Preserve lnStr(ln + 100)
                     lnStr(ln - 1) = New System.Text.StringBuilder
                     If itm.keyword <> vbCr Then
-                        If lastSection And itm.keyword.ToUpper = pKeyWord.ToUpper Then
+                        If isTargetSection And itm.keyword.ToUpper = pKeyWord.ToUpper Then
                             updated = True
                             updateSection = True
                             ' The new value replaces the operand, but the line's original trailing
@@ -255,7 +254,7 @@ Public Class cIniFile
             End If
 
             ' 기존에 키워드가 존재하지 않으면
-            If lastSection And updateSection = False Then
+            If isTargetSection And updateSection = False Then
                 ln += 1
                 If UBound(lnStr) = ln Then ReDim Preserve lnStr(ln + 100)
                 lnStr(ln - 1) = New System.Text.StringBuilder(pKeyWord & "=" & pPutVal)

@@ -39,19 +39,19 @@ Public Class cSqlString
         If mStr.Length > 0 Then mStr.Append(区切り文字)
 
         ' 引用符補正.
-        Dim strKUsin As String
+        Dim 閉じ引用符 As String
         ' Opening brackets get their closing mate, e.g. "[" turns abc into [abc]. Any other 引用符 is
         ' used on both sides.
         If 引用符 = "[" Then
-            strKUsin = "]"
+            閉じ引用符 = "]"
         ElseIf 引用符 = "(" Then
-            strKUsin = ")"
+            閉じ引用符 = ")"
         ElseIf 引用符 = "{" Then
-            strKUsin = "}"
+            閉じ引用符 = "}"
         ElseIf 引用符 = "<" Then
-            strKUsin = ">"
+            閉じ引用符 = ">"
         Else
-            strKUsin = 引用符
+            閉じ引用符 = 引用符
         End If
 
         ' 値一覧拡張.
@@ -67,7 +67,7 @@ Public Class cSqlString
         If 引用符 = "'" Then strVal = Replace(値, "'", "''")
 
         ' 文字列連結.
-        mStr.Append(引用符 & strVal & strKUsin)
+        mStr.Append(引用符 & strVal & 閉じ引用符)
 
     End Sub
     Public Sub Add(ByVal 値 As String, ByVal is値重複なし As Boolean,
