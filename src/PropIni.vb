@@ -81,7 +81,6 @@ Module PropIni
     ''' <param name="keyword">キーワード</param>
     ''' <param name="iniPath">iniファイルのパス</param>
     Public Function GetString(ByVal section As String, ByVal keyword As String, Optional ByVal iniPath As String = IniFileName) As String
-        Dim Path As String = fc.s文字関係.AddTail(fc.aシステム関係.実行時のEXEパス(), "\") & iniPath
         Dim rStr As String = ""
         ' Only firstCare.ini (exact case), Upload.ini and color.ini (any case) are read. Any other
         ' name returns an empty string.
@@ -90,7 +89,7 @@ Module PropIni
         ElseIf LCase(iniPath) = LCase("Upload.ini") Then
             rStr = fc.IniUpload.GetString(section, keyword)
         ElseIf LCase(iniPath) = LCase(ColorIniName) Then
-            If mIniColor Is Nothing Then mIniColor = New cIniFile(Path)
+            If mIniColor Is Nothing Then mIniColor = New cIniFile(fc.s文字関係.AddTail(fc.aシステム関係.実行時のEXEパス(), "\") & iniPath)
             rStr = mIniColor.GetString(section, keyword)
         End If
         Return rStr
